@@ -16,7 +16,6 @@ Namespace DatabaseServices
         Start = 0
         LayerName = 8
         ExtendedDataRegAppName = 1001
-        ExtendedDataAsciiString = 1000
     End Enum
 
     Public Enum TextHorizontalMode
@@ -29,7 +28,6 @@ Namespace DatabaseServices
         TextBase = 0
         TextBottom = 1
         TextVerticalMid = 2
-        TextTop = 3
     End Enum
 
     Public Structure TypedValue
@@ -109,10 +107,7 @@ Namespace DatabaseServices
 
         ' Each 1001 value starts one application's section; a section given here replaces that
         ' application's section and leaves the others.
-        Public Property XData As ResultBuffer
-            Get
-                Return New ResultBuffer(Sections.SelectMany(Function(s) s).ToArray())
-            End Get
+        Public WriteOnly Property XData As ResultBuffer
             Set(ByVal value As ResultBuffer)
                 For Each tv In value.Values
                     If tv.TypeCode = DxfCode.ExtendedDataRegAppName Then
