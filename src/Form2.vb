@@ -873,15 +873,15 @@ RACUNSKI_DIO:
                         ' Enlarges when the cumulative flow exceeds 99 % of full-pipe capacity.
                         If proracunati_profil_ > 0.99 Then
 
+                            Dim Dimenzija_cijevi As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value)
                             If Lista_ID_OD_cijevi_f2(ii) = "OD" Then
-                                Dim Dimenzija_cijevi As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value) + 2 * GLOBAL_DEBLJINA_STJENKE
-                                DataGridView1.Rows(ii).Cells(17).Value = Dimenzija_cijevi.ToString
+                                Dimenzija_cijevi = Dimenzija_cijevi + 2 * GLOBAL_DEBLJINA_STJENKE
                             End If
 
-                            ' OD rows are first converted back to the outer size. The +1 then
-                            ' forces the next selection to be strictly larger: 235.4 + 14.6 = 250,
-                            ' then 251 as the new minimum.
-                            Dim MINIMALNI_PROFIL_CIJEVI1 As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value) + 1
+                            ' OD rows take the outer size, column 17 keeps the inner one. The +1
+                            ' then forces the next selection to be strictly larger: 235.4 + 14.6 =
+                            ' 250, then 251 as the new minimum.
+                            Dim MINIMALNI_PROFIL_CIJEVI1 As Double = Dimenzija_cijevi + 1
                             MINIMALNI_PROFIL_CIJEVI = MINIMALNI_PROFIL_CIJEVI1
                             GoTo PAUSE
                         End If
@@ -943,11 +943,11 @@ RACUNSKI_DIO:
                         ' Filling is compared in percent against ISPUNJENOST_PROFILA. A pipe that
                         ' passes on capacity can still be enlarged here.
                         If promil_isputenosti > ISPUNJENOST_PROFILA Then
+                            Dim Dimenzija_cijevi As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value)
                             If Lista_ID_OD_cijevi_f2(ii) = "OD" Then
-                                Dim Dimenzija_cijevi As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value) + 2 * GLOBAL_DEBLJINA_STJENKE
-                                DataGridView1.Rows(ii).Cells(17).Value = Dimenzija_cijevi.ToString
+                                Dimenzija_cijevi = Dimenzija_cijevi + 2 * GLOBAL_DEBLJINA_STJENKE
                             End If
-                            Dim MINIMALNI_PROFIL_CIJEVI1 As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value) + 1
+                            Dim MINIMALNI_PROFIL_CIJEVI1 As Double = Dimenzija_cijevi + 1
                             MINIMALNI_PROFIL_CIJEVI = MINIMALNI_PROFIL_CIJEVI1
                             GoTo PAUSE
                         End If
@@ -1111,8 +1111,8 @@ RACUNSKI_DIO:
 
         PROMJENA_CELIJE = 0
 
-        ' From here any failing statement is skipped and execution continues with the next one,
-        ' including inside the drawing transaction.
+        ' From here a failing statement is skipped. One inside the drawing transaction resumes
+        ' after its Using block, so the transaction ends without Commit and the form closes.
         On Error Resume Next
 
         Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument

@@ -71,16 +71,25 @@ Public Class PosloviTests
     <Fact>
     Public Sub Katalog_bez_dovoljno_velikog_profila()
         Dim pocetni As Double = MINIMALNI_PROFIL_CIJEVI_POCETNI
+        Dim ispunjenost As Double = ISPUNJENOST_PROFILA
         Try
             Pokreni(Primjer(), True, Sub(f) f.Close())
             MINIMALNI_PROFIL_CIJEVI_POCETNI = 1200
             Pokreni(Primjer(), True, Sub(f) f.Close())
+            Assert.Equal({"ESScad - Upozorenje"}, Poruke)
+            Assert.Equal(0, KORISITI_AUTOMATSKO_DIMENZIONIRANJE)
+            Assert.Equal("188.2|235.4|||235.4|296.6|||300|400|400||", Stupac(17))
+
+            ' cijev OD koja ni s najvećim profilom ne prolazi zadržava unutarnji promjer zadnjeg profila
+            MINIMALNI_PROFIL_CIJEVI_POCETNI = pocetni
+            ISPUNJENOST_PROFILA = 1
+            Pokreni(Primjer(), True, Sub(f) f.Close())
         Finally
             MINIMALNI_PROFIL_CIJEVI_POCETNI = pocetni
+            ISPUNJENOST_PROFILA = ispunjenost
         End Try
         Assert.Equal({"ESScad - Upozorenje"}, Poruke)
-        Assert.Equal(0, KORISITI_AUTOMATSKO_DIMENZIONIRANJE)
-        Assert.Equal("188.2|235.4|||235.4|296.6|||300|400|400||", Stupac(17))
+        Assert.Equal("593.2|235.4|||235.4|296.6|||300|400|400||", Stupac(17))
     End Sub
 
     ' 3: tablica u crtežu
