@@ -858,17 +858,17 @@ RACUNSKI_DIO:
 
                     Loop
 
-                    ' Qmax holds the full-pipe velocity in m/s and goes to column 19. Vmax holds
-                    ' the full-pipe flow in l/s and goes to column 18.
-                    Dim Qmax As Double = Math.Round(srednja_vrijednost, 3)
+                    ' Vmax is the full-pipe velocity in m/s (column 19), Qmax the full-pipe flow in
+                    ' l/s (column 18).
+                    Dim Vmax As Double = Math.Round(srednja_vrijednost, 3)
                     ' Flow = v·π·D²/4 in m³/s, times 1000 for l/s. Example: v = 1.2 m/s, D = 0.3 m
                     ' gives 1.2·0.09·3.14159·1000/4 = 84.823 l/s.
-                    Dim Vmax As Double = Math.Round(Qmax * (profil_cijevi ^ 2) * 3.14159 * 1000 / 4, 3)
+                    Dim Qmax As Double = Math.Round(Vmax * (profil_cijevi ^ 2) * 3.14159 * 1000 / 4, 3)
 
                     ' AUTOMATSKI ODABIR PROFILA
                     If KORISITI_AUTOMATSKO_DIMENZIONIRANJE = 1 Then
                         Dim proracunati_profil As Double = DataGridView1.Rows(ii).Cells(15).Value
-                        Dim proracunati_profil_ As Double = proracunati_profil / Vmax
+                        Dim proracunati_profil_ As Double = proracunati_profil / Qmax
 
                         ' Enlarges when the cumulative flow exceeds 99 % of full-pipe capacity.
                         If proracunati_profil_ > 0.99 Then
@@ -888,10 +888,10 @@ RACUNSKI_DIO:
 
                     End If
 
-                    DataGridView1.Rows(ii).Cells(18).Value = Vmax.ToString
-                    DataGridView1.Rows(ii).Cells(19).Value = Qmax.ToString
+                    DataGridView1.Rows(ii).Cells(18).Value = Qmax.ToString
+                    DataGridView1.Rows(ii).Cells(19).Value = Vmax.ToString
 
-                    Dim odnos_protoka As Double = DataGridView1.Rows(ii).Cells(15).Value / Vmax
+                    Dim odnos_protoka As Double = DataGridView1.Rows(ii).Cells(15).Value / Qmax
                     odnos_protoka = Math.Round(odnos_protoka, 5)
                     DataGridView1.Rows(ii).Cells(22).Value = odnos_protoka.ToString
 
@@ -1016,9 +1016,8 @@ RACUNSKI_DIO:
                     DataGridView1.Rows(ii).Cells(24).Value = pripadni_KoefH_ABS.ToString
 
                     ' UPIS NOVOG podataka 25. stupac Vs abs
-                    Dim Vs_apsolutna As Double = pripadni_KoefH_ABS * Qmax
-                    ' Partial-fill velocity = velocity ratio × full-pipe velocity (the Qmax
-                    ' variable).
+                    Dim Vs_apsolutna As Double = pripadni_KoefH_ABS * Vmax
+                    ' Partial-fill velocity = velocity ratio × full-pipe velocity.
                     Vs_apsolutna = Math.Round(Vs_apsolutna, 5)
                     DataGridView1.Rows(ii).Cells(25).Value = Vs_apsolutna.ToString
 
@@ -1102,8 +1101,8 @@ RACUNSKI_DIO:
 
         Loop
 
-        Dim Qmax As Double = Math.Round(srednja_vrijednost, 4)
-        Dim Vmax As Double = Math.Round(Qmax * (profil_cijevi ^ 2) * 3.14159 * 1000 / 4, 4)
+        Dim Vmax As Double = Math.Round(srednja_vrijednost, 4)
+        Dim Qmax As Double = Math.Round(Vmax * (profil_cijevi ^ 2) * 3.14159 * 1000 / 4, 4)
 
     End Sub
 
