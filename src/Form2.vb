@@ -881,8 +881,7 @@ RACUNSKI_DIO:
                             ' OD rows take the outer size, column 17 keeps the inner one. The +1
                             ' then forces the next selection to be strictly larger: 235.4 + 14.6 =
                             ' 250, then 251 as the new minimum.
-                            Dim MINIMALNI_PROFIL_CIJEVI1 As Double = Dimenzija_cijevi + 1
-                            MINIMALNI_PROFIL_CIJEVI = MINIMALNI_PROFIL_CIJEVI1
+                            MINIMALNI_PROFIL_CIJEVI = Dimenzija_cijevi + 1
                             GoTo PAUSE
                         End If
 
@@ -947,8 +946,7 @@ RACUNSKI_DIO:
                             If Lista_ID_OD_cijevi_f2(ii) = "OD" Then
                                 Dimenzija_cijevi = Dimenzija_cijevi + 2 * GLOBAL_DEBLJINA_STJENKE
                             End If
-                            Dim MINIMALNI_PROFIL_CIJEVI1 As Double = Dimenzija_cijevi + 1
-                            MINIMALNI_PROFIL_CIJEVI = MINIMALNI_PROFIL_CIJEVI1
+                            MINIMALNI_PROFIL_CIJEVI = Dimenzija_cijevi + 1
                             GoTo PAUSE
                         End If
                     End If
@@ -2201,7 +2199,7 @@ Prekid_Iskop:
         For Each oScreen As Screen In Screen.AllScreens
             ' The form is centred on the monitor whose device name matches screen_device. If none
             ' matches, it stays where Windows placed it.
-            If oScreen.DeviceName.ToString = screen_device Then
+            If oScreen.DeviceName = screen_device Then
 
                 Me.StartPosition = FormStartPosition.Manual
                 Dim po_visini As Integer = (oScreen.WorkingArea.Height / 2) - (Me.Height / 2)
