@@ -317,44 +317,44 @@ Namespace DatabaseServices
 
         Public Sub DxfOut(ByVal fileName As String, ByVal precision As Integer, ByVal saveThumbnail As Boolean)
             Dim w As New StringWriter(CultureInfo.InvariantCulture)
-            Dim par = Sub(code As Integer, value As Object)
-                          w.WriteLine(code.ToString().PadLeft(3))
-                          w.WriteLine(Convert.ToString(value, CultureInfo.InvariantCulture))
-                      End Sub
-            Dim tocka = Sub(first As Integer, p As Point3d)
-                            par(first, Math.Round(p.X, precision))
-                            par(first + 10, Math.Round(p.Y, precision))
-                            par(first + 20, Math.Round(p.Z, precision))
-                        End Sub
-            par(0, "SECTION")
-            par(2, "ENTITIES")
+            Dim writePair = Sub(code As Integer, value As Object)
+                                w.WriteLine(code.ToString().PadLeft(3))
+                                w.WriteLine(Convert.ToString(value, CultureInfo.InvariantCulture))
+                            End Sub
+            Dim writePoint = Sub(first As Integer, p As Point3d)
+                                 writePair(first, Math.Round(p.X, precision))
+                                 writePair(first + 10, Math.Round(p.Y, precision))
+                                 writePair(first + 20, Math.Round(p.Z, precision))
+                             End Sub
+            writePair(0, "SECTION")
+            writePair(2, "ENTITIES")
             For Each ent In Entities
-                par(0, ent.DxfName)
-                par(8, ent.Layer)
-                If ent.ColorIndex <> 256 Then par(62, ent.ColorIndex)
+                writePair(0, ent.DxfName)
+                writePair(8, ent.Layer)
+                If ent.ColorIndex <> 256 Then writePair(62, ent.ColorIndex)
                 If TypeOf ent Is Line Then
-                    tocka(10, DirectCast(ent, Line).StartPoint)
-                    tocka(11, DirectCast(ent, Line).EndPoint)
+                    writePoint(10, DirectCast(ent, Line).StartPoint)
+                    writePoint(11, DirectCast(ent, Line).EndPoint)
                 ElseIf TypeOf ent Is Circle Then
-                    tocka(10, DirectCast(ent, Circle).Center)
-                    par(40, DirectCast(ent, Circle).Radius)
+                    writePoint(10, DirectCast(ent, Circle).Center)
+                    writePair(40, DirectCast(ent, Circle).Radius)
                 Else
                     Dim text As DBText = ent
-                    tocka(10, text.Position)
-                    par(40, text.Height)
-                    par(1, text.TextString)
-                    par(50, Math.Round(text.Rotation * 180 / Math.PI, precision))
-                    par(41, text.WidthFactor)
-                    par(72, CInt(text.HorizontalMode))
-                    tocka(11, text.AlignmentPoint)
-                    par(73, CInt(text.VerticalMode))
+                    writePoint(10, text.Position)
+                    writePair(40, text.Height)
+                    writePair(1, text.TextString)
+                    writePair(50, Math.Round(text.Rotation * 180 / Math.PI, precision))
+                    writePair(41, text.WidthFactor)
+                    writePair(72, CInt(text.HorizontalMode))
+                    writePoint(11, text.AlignmentPoint)
+                    writePair(73, CInt(text.VerticalMode))
                 End If
                 For Each tv In ent.Sections.SelectMany(Function(s) s)
-                    par(tv.TypeCode, tv.Value)
+                    writePair(tv.TypeCode, tv.Value)
                 Next
             Next
-            par(0, "ENDSEC")
-            par(0, "EOF")
+            writePair(0, "ENDSEC")
+            writePair(0, "EOF")
             File.WriteAllText(fileName, w.ToString())
         End Sub
     End Class
