@@ -4,8 +4,8 @@ Imports Xunit
 
 Public Class PosloviTests
 
-    Private Shared Function Stupac(ByVal stupac_ As Integer) As String
-        Return String.Join("|", Tablica.Take(13).Select(Function(red) red(stupac_)))
+    Private Shared Function Stupac(ByVal broj_stupca As Integer) As String
+        Return String.Join("|", Tablica.Take(13).Select(Function(red) red(broj_stupca)))
     End Function
 
     ' 1: tablica svih kanala s promjerima iz crteža, natpisi iz prijevoda, forma na sredini monitora
