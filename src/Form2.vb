@@ -935,13 +935,13 @@ RACUNSKI_DIO:
                     Dim dimenzija_pripadni_odnos_brz As Double = Math.Round(pripadni_odnos_dimenzije, 5)
 
                     DataGridView1.Rows(ii).Cells(23).Value = dimenzija_pripadni_odnos_brz.ToString
-                    Dim promil_isputenosti As Double = dimenzija_pripadni_odnos_brz * 100
+                    Dim postotak_ispunjenosti As Double = dimenzija_pripadni_odnos_brz * 100
 
                     ' AUTOMATSKI ODABIR PROFILA
                     If KORISITI_AUTOMATSKO_DIMENZIONIRANJE = 1 Then
                         ' Filling is compared in percent against ISPUNJENOST_PROFILA. A pipe that
                         ' passes on capacity can still be enlarged here.
-                        If promil_isputenosti > ISPUNJENOST_PROFILA Then
+                        If postotak_ispunjenosti > ISPUNJENOST_PROFILA Then
                             Dim Dimenzija_cijevi As Double = CDbl(DataGridView1.Rows(ii).Cells(17).Value)
                             If Lista_ID_OD_cijevi_f2(ii) = "OD" Then
                                 Dimenzija_cijevi = Dimenzija_cijevi + 2 * GLOBAL_DEBLJINA_STJENKE
@@ -952,7 +952,7 @@ RACUNSKI_DIO:
                     End If
 
                     ' GORNJA GRANICA ISPUNJENOSTI
-                    If promil_isputenosti > 100 Then
+                    If postotak_ispunjenosti > 100 Then
 
                         ' Filling over 100 % aborts the whole load. Rows after this one keep empty
                         ' result cells and the form closes.
@@ -965,8 +965,8 @@ RACUNSKI_DIO:
 
                     End If
 
-                    promil_isputenosti = Math.Round(promil_isputenosti, 3)
-                    DataGridView1.Rows(ii).Cells(20).Value = promil_isputenosti.ToString
+                    postotak_ispunjenosti = Math.Round(postotak_ispunjenosti, 3)
+                    DataGridView1.Rows(ii).Cells(20).Value = postotak_ispunjenosti.ToString
 
                     ' Water depth in mm = filling ratio × inner diameter. Example: 0.47 × 0.3 m ×
                     ' 1000 = 141 mm.
